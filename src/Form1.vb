@@ -106,6 +106,8 @@ Public Class Form1
             game = game.Substring(game.LastIndexOf("\") + 1)
             game = game.Remove(game.LastIndexOf("."))
             LaunchGame.Text = "Launch " + game
+            LaunchGame.Enabled = True
+            Label1.Text = "Enter Ip:port to connect to a server:"
         Else
             LaunchGame.Enabled = False
             LaunchGame.Text = "Launch Urban Terror"
@@ -144,8 +146,8 @@ Public Class Form1
             If Not Command.Contains("urt://") Then
                 StartGame()
             End If
-            ' Close application
-            Me.Close()
+            ' Close application once the dialog is gone: Mono ignores Close on the form it disables
+            Me.BeginInvoke(New Action(AddressOf Me.Close))
         End If
     End Sub
 
